@@ -10,9 +10,9 @@ namespace Renmelia.CustAttrib.Test
 		public static void Main(String[] args) 
 		{ 
 			TestSort tester = new TestSort();
-			// Only the name-sorted catalog runs; TestPriceCatalog has to be called here to
-			// exercise descending price order.
+			// The name-sorted catalog runs first, then the price-sorted one in descending order.
 			tester.TestNameCatalog();
+			tester.TestPriceCatalog();
 		}
 		public void TestNameCatalog()
 		{
