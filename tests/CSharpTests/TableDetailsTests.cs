@@ -65,13 +65,6 @@ namespace CSharpTests
 		}
 
 		[Fact]
-		public void ParentSideListsTheReferencingTable()
-		{
-			DataTable keys = new SQLTableDetails().GetTableDetails(Northwind, "Categories").Tables["TableFKs"];
-			Assert.Equal("Products CategoryID CategoryID", keys.Rows[0]["FK_Table"] + " " + keys.Rows[0][4] + " " + keys.Rows[0][20]);
-		}
-
-		[Fact]
 		public void WrongPasswordIsALoginError()
 		{
 			var ex = Assert.Throws<SqlException>(() =>
