@@ -14,15 +14,21 @@ namespace CSharpTests
 				.Select(i => string.Join("|", i.SubItems.Cast<ListViewItem.ListViewSubItem>().Select(s => s.Text))).ToArray();
 		}
 
+		private static frmTableInfo Open(string tableName)
+		{
+			var form = new frmTableInfo();
+			form.ConnectionString = TableDetailsTests.Northwind;
+			form.TableName = tableName;
+			form.Show();
+			Application.DoEvents();
+			return form;
+		}
+
 		[Fact]
 		public void ShowsAllFiveTabsForProducts()
 		{
-			using (var form = new frmTableInfo())
+			using (frmTableInfo form = Open("Northwind.Products"))
 			{
-				form.ConnectionString = TableDetailsTests.Northwind;
-				form.TableName = "Northwind.Products";
-				form.Show();
-				Application.DoEvents();
 
 				Assert.Equal("Northwind.Products", form.Controls.Find("lblTableName", true).Single().Text);
 				var columns = (ListView)form.Controls.Find("ltvColumns", true).Single();
@@ -42,12 +48,8 @@ namespace CSharpTests
 		[Fact]
 		public void ReferencedTableListsItsChildren()
 		{
-			using (var form = new frmTableInfo())
+			using (frmTableInfo form = Open("Northwind.Categories"))
 			{
-				form.ConnectionString = TableDetailsTests.Northwind;
-				form.TableName = "Northwind.Categories";
-				form.Show();
-				Application.DoEvents();
 				Assert.Equal(new[] { "Products   (Northwind)|CategoryID|CategoryID|FK_Products_Categories" }, Rows(form, "ltvChildFKs"));
 				Assert.Contains("Unique Constraint|UQ_Categories_CategoryName||Yes|CategoryName|InnoDB", Rows(form, "ltvIndexes"));
 			}
