@@ -3,7 +3,7 @@
 set -euo pipefail
 cd "$(dirname "$0")"
 missing=()
-for package in mono-devel xvfb xauth mariadb-server; do
+for package in mono-devel xvfb xauth mariadb-server fonts-liberation; do
     dpkg -s "$package" >/dev/null 2>&1 || missing+=("$package")
 done
 if [ ${#missing[@]} -gt 0 ]; then
