@@ -17,13 +17,20 @@ Public Class handlerequest
         c.Name = "john"
 
         Dim f As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter()   'create a binary formatter
-        f.Serialize(s, c)                                                               'write the object to the stream
+        Try
+            f.Serialize(s, c)                                                           'write the object to the stream
 
-        ' Push the buffered serialized bytes out to the network before closing.
-        s.Flush()                                                           'flush and close the stream
-        ' Closing the buffered stream also closes the network stream beneath it.
-        s.Close()
-        Console.WriteLine("class1 delivered")
+            ' Push the buffered serialized bytes out to the network before closing.
+            s.Flush()                                                       'flush and close the stream
+            ' Closing the buffered stream also closes the network stream beneath it.
+            s.Close()
+            Console.WriteLine("class1 delivered")
+        Catch ex As System.IO.IOException
+            ' The client left before the object was sent; only this request ends.
+            Console.WriteLine("class1 not delivered: " & ex.Message)
+        Finally
+            tcpclient.Close()                                               'close the connection on every path
+        End Try
     End Sub
 
 End Class

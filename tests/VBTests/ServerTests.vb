@@ -1,3 +1,4 @@
+Imports System.Net.Sockets
 Imports System.Runtime.Serialization.Formatters.Binary
 Imports System.Xml
 
@@ -23,6 +24,18 @@ Public Class ServerTests
             Dim sent = CType(New BinaryFormatter().Deserialize(server.Receive()), ClassToSerialize.MyClass1)
             Assert.Equal("john", sent.Name)
             Assert.Equal(New Date(2000, 12, 12), sent.DateOfBirth)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SerializingServerGoesOnAfterAClientLeavesFirst()
+        Using server As New ServerRun("Servercreateobjectserializeitand.exe")
+            Using leaving As New TcpClient("localhost", 8080)
+                leaving.LingerState = New LingerOption(True, 0)     ' closing resets the connection
+            End Using
+            Threading.Thread.Sleep(500)
+            Dim sent = CType(New BinaryFormatter().Deserialize(server.Receive()), ClassToSerialize.MyClass1)
+            Assert.Equal("john", sent.Name)
         End Using
     End Sub
 End Class
