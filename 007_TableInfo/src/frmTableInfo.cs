@@ -765,8 +765,8 @@ namespace TableInfo
 				}
 				if ((int) dr[0] == 193)  // SELECT
 				{
-					// Any ProtectType other than 205 is shown as "Denied".
-					if ((int) dr["ProtectType"] == 205)
+					// ProtectType 206 is a DENY; 205 is a grant and 204 a grant with the grant option.
+					if ((int) dr["ProtectType"] != 206)
 					{
 						lvi.SubItems[1].Text = "Granted";
 					}
@@ -777,7 +777,7 @@ namespace TableInfo
 				}
 				if ((int) dr[0] == 195)  // INSERT
 				{
-					if ((int) dr["ProtectType"] == 205)
+					if ((int) dr["ProtectType"] != 206)
 					{
 						lvi.SubItems[2].Text = "Granted";
 					}
@@ -788,7 +788,7 @@ namespace TableInfo
 				}
 				if ((int) dr[0] == 197)  // UPDATE
 				{
-					if ((int) dr["ProtectType"] == 205)
+					if ((int) dr["ProtectType"] != 206)
 					{
 						lvi.SubItems[3].Text = "Granted";
 					}
@@ -799,7 +799,7 @@ namespace TableInfo
 				}
 				if ((int) dr[0] == 196)  // DELETE
 				{
-					if ((int) dr["ProtectType"] == 205)
+					if ((int) dr["ProtectType"] != 206)
 					{
 						lvi.SubItems[4].Text = "Granted";
 					}
@@ -810,7 +810,7 @@ namespace TableInfo
 				}
 				if ((int) dr[0] == 26)  // DRI
 				{
-					if ((int) dr["ProtectType"] == 205)
+					if ((int) dr["ProtectType"] != 206)
 					{
 						lvi.SubItems[5].Text = "Granted";
 					}

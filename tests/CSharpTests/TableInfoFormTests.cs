@@ -52,6 +52,8 @@ namespace CSharpTests
 			{
 				Assert.Equal(new[] { "Products   (Northwind)|CategoryID|CategoryID|FK_Products_Categories" }, Rows(form, "ltvChildFKs"));
 				Assert.Contains("Unique Constraint|UQ_Categories_CategoryName||Yes|CategoryName|InnoDB", Rows(form, "ltvIndexes"));
+				// The seed grants clerk SELECT with the grant option (ProtectType 204).
+				Assert.Equal(new[] { "clerk|Granted||||" }, Rows(form, "ltvPermissions"));
 			}
 		}
 	}
