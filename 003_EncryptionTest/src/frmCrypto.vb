@@ -71,7 +71,7 @@ Public Class frmCrypto
                 ' The output name is the source plus .enc, the same name the decrypt handler reads
                 ' back when Replace File is off.
                 strFile = strFile & ".enc"
-                blnSuccess = objCrypto.EncryptFile(txtFilename.Text, strFile)
+                blnSuccess = objCrypto.EncryptFile(txtFilename.Text.Trim, strFile)
             End If
             If blnSuccess Then
                 ' strFile names the file just written, so the output box shows its contents, or
