@@ -23,11 +23,19 @@ Public Class handlerequest
         tb.WriteEndElement()
         tb.WriteEndElement()
         tb.WriteEndDocument()
-        tb.Flush()
-        ' Closing the writer also closes the buffered and network streams, which ends the
-        ' client's connection.
-        tb.Close()
-        Console.WriteLine("XML document delivered")
+        ' The document is still buffered here; it reaches the network on Flush.
+        Try
+            tb.Flush()
+            ' Closing the writer also closes the buffered and network streams, which ends the
+            ' client's connection.
+            tb.Close()
+            Console.WriteLine("XML document delivered")
+        Catch ex As IOException
+            ' The client left before the document was sent; only this request ends.
+            Console.WriteLine("XML document not delivered: " & ex.Message)
+        Finally
+            tcpclient.Close()
+        End Try
     End Sub
 End Class
 Module Module1
