@@ -1,6 +1,6 @@
 -- Seed for the SQL Server stand-in (stubs/SqlServer): the database Northwind, the login sa that sees
--- only it, a second user with table grants, and the five catalog procedures that 008's
--- GetTableDetails calls, computed from MariaDB's information_schema. Each procedure takes the table as
+-- only it, a second user with table grants, and the five catalog procedures that
+-- TableInfoData's GetTableDetails calls, computed from MariaDB's information_schema. Each procedure takes the table as
 -- "owner.table" (owner is the database) or "table", and fills a temporary table whose declared
 -- column types are the ones the callers read (INT, BOOLEAN as bit, VARCHAR) before returning it.
 DROP DATABASE IF EXISTS Northwind;

@@ -1,4 +1,4 @@
-' Stand-in for the members of System.Data.OracleClient that 006's OracleDemo calls. Neither an
+' Stand-in for the members of System.Data.OracleClient that OracleDemo calls. Neither an
 ' Oracle server nor Oracle's client library can be had here, so every call is handed on to MariaDB
 ' through MySqlConnector: a user id names the MariaDB user and its database (in Oracle a user is a
 ' schema), every data source (TNS alias) reaches the one MariaDB server that MARIADB_HOST and

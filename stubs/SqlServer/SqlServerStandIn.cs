@@ -1,5 +1,5 @@
-// Stand-in for SQL Server: a small TDS 7.4 server for the managed SqlClient of Mono, which 007 and
-// 008 reach SQL Server through. SQL Server can't be had here, so every session is handed on to
+// Stand-in for SQL Server: a small TDS 7.4 server for the managed SqlClient of Mono, which TableInfo
+// and TableInfoData reach SQL Server through. SQL Server can't be had here, so every session is handed on to
 // MariaDB through MySqlConnector: the login's name, password and database become MariaDB's user,
 // password and database; batches run there (EXEC proc args as CALL proc(args)), sp_executesql RPCs
 // with their parameters bound, and result sets and errors come back in TDS. It listens on 127.0.0.1,

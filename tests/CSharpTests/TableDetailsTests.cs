@@ -7,7 +7,7 @@ using Xunit;
 
 namespace CSharpTests
 {
-	// 008 through the SQL Server stand-in of stubs/ and the seed's Northwind (stubs/start.sh).
+	// TableInfoData through the SQL Server stand-in of stubs/ and the seed's Northwind (stubs/start.sh).
 	public class TableDetailsTests
 	{
 		public const string Northwind = "Data Source=(local);Initial Catalog=Northwind;User ID=sa;Password=northwind";
