@@ -868,7 +868,7 @@ namespace TableInfo
 			{
 				// Descending is a bit mask with bit k for the k-th key column, which sits at
 				// position 4 + k. The third key (position 6) tests mask 4.
-				intIXOption = Power(2, arrayIndex-4);
+				intIXOption = Power(2, arrayIndex-index);
 				if (strIX == "") 
 				{
 					if (FlagExists)
